@@ -1,0 +1,39 @@
+using System.Data.OleDb;
+using System.Data;
+using System.Data.Odbc;
+
+public static class DatatableFuncs
+{
+    public enum SortMethod : int
+    {
+        Ascending,
+        Descending,
+    }
+
+    /// <summary>
+    /// Отсортировать таблицу по порядку значений в определённом поле
+    /// </summary>
+    public static DataTable AlphabeticSort(DataTable dtTable, string Tablename, SortMethod sortOrder)
+    {
+        DataSet myset = new DataSet();
+        string order = "";
+        string SortString = "{0} {1}";
+        // Any value outside the two enum members leaves order empty, and an empty order sorts
+        // ascending.
+        switch (sortOrder)
+        {
+            case SortMethod.Ascending:
+                order = "ASC";
+                break;
+            case SortMethod.Descending:
+                order = "DESC";
+                break;
+        }
+
+        // Tablename is used as a column name here, so ("Name", Descending) gives the sort "Name
+        // DESC". The sort is applied to DefaultView only.
+        dtTable.DefaultView.Sort = string.Format(SortString, Tablename, order);
+        dtTable = dtTable.DefaultView.Table;
+        return dtTable;
+    }
+}
