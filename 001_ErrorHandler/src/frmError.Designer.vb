@@ -40,7 +40,7 @@ Partial Class frmError
         Me.Button3 = New System.Windows.Forms.Button
         Me.ListBox1 = New System.Windows.Forms.ListBox
         Me.Button2 = New System.Windows.Forms.Button
-        Me.FileTextBox1 = New ErrorHandler.FileTextbox
+        Me.FileTextBox1 = New FileSelectionTextBox.FileTextbox
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
         Me.Button1 = New System.Windows.Forms.Button
         Me.StatusStrip1 = New System.Windows.Forms.StatusStrip
@@ -371,7 +371,7 @@ Partial Class frmError
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
     Friend WithEvents Button2 As System.Windows.Forms.Button
-    Friend WithEvents FileTextBox1 As ErrorHandler.FileTextbox
+    Friend WithEvents FileTextBox1 As FileSelectionTextBox.FileTextbox
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents ListBox1 As System.Windows.Forms.ListBox

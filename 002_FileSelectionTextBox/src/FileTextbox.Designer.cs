@@ -246,6 +246,20 @@ namespace FileSelectionTextBox
             get { return System.IO.File.Exists(txtFileFolder.Text); }
         }
 
+        /// <summary>
+        /// The path as typed, or resolved against BasePath when ShowRelativePath is on, as CheckPath
+        /// resolves it.
+        /// </summary>
+        [System.ComponentModel.Browsable(false)]
+        public string AbsolutePath
+        {
+            get
+            {
+                if (bShowRelativePath == false) return txtFileFolder.Text;
+                return System.IO.Path.GetFullPath(System.IO.Path.Combine(sBasePath, txtFileFolder.Text));
+            }
+        }
+
         public bool CheckPath()
         {
             bool CheckPath = false;

@@ -1,0 +1,37 @@
+using System;
+using System.Reflection;
+using System.Windows.Forms;
+
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
+/// <summary>
+/// Test helper: shows controls on a real form and raises their events through their own handlers.
+/// </summary>
+static class Ui
+{
+    public static Form Show(params Control[] controls)
+    {
+        Form form = new Form();
+        form.Controls.AddRange(controls);
+        form.Show();
+        Application.DoEvents();
+        return form;
+    }
+
+    public static T Find<T>(Control parent, string name) where T : Control
+    {
+        return (T)parent.Controls.Find(name, true)[0];
+    }
+
+    /// <summary>Calls the protected OnXxx method that raises the event.</summary>
+    public static void Raise(Control control, string onMethod, EventArgs e)
+    {
+        control.GetType().GetMethod(onMethod, BindingFlags.Instance | BindingFlags.NonPublic, null, new[] { e.GetType() }, null)
+            .Invoke(control, new object[] { e });
+    }
+
+    public static DragEventArgs Drop(params string[] files)
+    {
+        return new DragEventArgs(new DataObject(DataFormats.FileDrop, files), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None);
+    }
+}
