@@ -83,7 +83,7 @@ Public Class EmailSettings
 
             msg.IsBodyHtml = True
             Dim client As SmtpClient = New SmtpClient
-            client.Host = "smtp.sbcglobal.yahoo.com"
+            If String.IsNullOrEmpty(client.Host) Then client.Host = "smtp.sbcglobal.yahoo.com"
             client.Credentials = New NetworkCredential("developer@smtp-account.example", "YOUR_SMTP_PASSWORD")
             client.Send(msg)
             Return True

@@ -104,7 +104,7 @@ Public Class frmError
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-
+        ListBox1.Items.Remove(ListBox1.SelectedItem)
     End Sub
 
     Private Sub cmdSaveReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSaveReport.Click

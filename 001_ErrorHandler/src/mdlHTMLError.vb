@@ -86,12 +86,12 @@ Module mdlHTMLError
     End Function
 
     ''' <summary>
-    ''' Callers must pass a non-Nothing string, as Length is read first. Markup is encoded before
-    ''' line breaks become BR tags; the other order would encode the tags too.
+    ''' Markup is encoded before line breaks become BR tags; the other order would encode the tags
+    ''' too.
     ''' </summary>
     Private Function CleanHTML(ByVal HTML As String) As String
 
-        If HTML.Length <> 0 Then
+        If Len(HTML) <> 0 Then
             HTML = System.Net.WebUtility.HtmlEncode(HTML)
             ' Only CR LF pairs are converted, so "a<b" & CrLf & "c" becomes "a&lt;b<BR>c" while a
             ' lone LF stays as is.
