@@ -210,9 +210,8 @@ public static class CSV
         {
             for (int j = 0; j <= datatable.Columns.Count - 1; j++)
             {
-                // Cells left unfilled by a short row hold DBNull, and this cast throws
-                // InvalidCastException on them.
-                aOut[i, j] = (string)datatable.Rows[i].ItemArray[j];
+                // Cells left unfilled by a short row hold DBNull, which becomes "".
+                aOut[i, j] = Convert.ToString(datatable.Rows[i].ItemArray[j]);
             }
         }
         return aOut;

@@ -31,9 +31,9 @@ public static class DatatableFuncs
         }
 
         // Tablename is used as a column name here, so ("Name", Descending) gives the sort "Name
-        // DESC". The sort is applied to DefaultView only.
+        // DESC". The rows come back in a new table, in the sorted order.
         dtTable.DefaultView.Sort = string.Format(SortString, Tablename, order);
-        dtTable = dtTable.DefaultView.Table;
+        dtTable = dtTable.DefaultView.ToTable();
         return dtTable;
     }
 }

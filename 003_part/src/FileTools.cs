@@ -43,9 +43,9 @@ public static class FileTools
 
                 //FIND NEXT SLASH:
                 iPos = szPath.IndexOf(@"\");
-                if (iPos == 0)
+                if (iPos == -1)
                     iPos = szPath.IndexOf("/");
-                if (iPos == 0)
+                if (iPos == -1)
                 {
                     //NO SLASH, THEN ENTIRE PATH IS SERVER AND SHARE
                     szDrive2 = @"\\" + szPath;
@@ -53,8 +53,8 @@ public static class FileTools
                 }
                 else
                 {
-                    szDrive2 = @"\\" + szPath.Substring(iPos - 1);
-                    szPath = szPath.Substring(iPos - 1);
+                    szDrive2 = @"\\" + szPath.Substring(0, iPos);
+                    szPath = szPath.Substring(iPos);
                 }
 
             }

@@ -83,6 +83,7 @@ namespace garsavo
         /// </summary>
         public bool LoadXml(XmlDocument doc)
 		{
+			this.Error = null;
 			this.sourceXml = doc;
 			AddTreeNode(sourceXml.DocumentElement,null);
 			if(Error!=null)
@@ -104,6 +105,7 @@ namespace garsavo
 		/// </summary>
 		public bool LoadXml(string path)
 		{
+			this.Error = null;
 			XmlDocument doc = new XmlDocument();
 			// With no resolver, external DTDs and entities are not fetched while the document is
 			// parsed.
@@ -384,9 +386,12 @@ namespace garsavo
 			// The root is rebuilt from the element in the first node's Tag. Any later edits to the
 			// original document are read back from that element.
 			doc.AppendChild(doc.CreateElement(GetTreeNodeXml(this.Nodes[0]).Name));
-			// InnerText must be set before AddXmlNode appends children, because setting InnerText
-			// replaces all existing child nodes.
-			doc.DocumentElement.InnerText=tXml.InnerText;
+			// Only an element whose tree node has no child nodes takes the inner text, which would
+			// otherwise repeat the text of all its descendants.
+			if(this.Nodes[0].Nodes.Count==0)
+			{
+				doc.DocumentElement.InnerText=tXml.InnerText;
+			}
 			for(i=0; i<=tXml.Attributes.Count-1; i++)
 			{
 				att = doc.DocumentElement.OwnerDocument.CreateAttribute(tXml.Attributes[i].Name);
@@ -417,9 +422,11 @@ namespace garsavo
 					tXml=(XmlElement)tn.Tag;
 					xe=inXmlNode.OwnerDocument.CreateElement(tXml.Name);
 					xn=inXmlNode.AppendChild(xe);
-					// Set before the child elements are added for the same reason. The recursion
-					// below would otherwise have its elements overwritten.
-					xn.InnerText=tXml.InnerText;
+					// Only a node without child nodes takes the inner text, as for the root.
+					if(tn.Nodes.Count==0)
+					{
+						xn.InnerText=tXml.InnerText;
+					}
 					for(j=0; j<=tXml.Attributes.Count-1; j++)
 					{
 						att = inXmlNode.OwnerDocument.CreateAttribute(tXml.Attributes[j].Name);
