@@ -95,7 +95,7 @@ namespace FileSelectionTextBox
             this.Controls.Add(this.txtFileFolder);
             this.Name = "FileTextbox";
             this.Size = new System.Drawing.Size(364, 23);
-            this.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtFileFolder_KeyDown);
+            this.txtFileFolder.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtFileFolder_KeyDown);
             ((System.ComponentModel.ISupportInitialize)(this.ErrorProvider1)).EndInit();
             this.ResumeLayout(false);
             this.PerformLayout();

@@ -91,7 +91,7 @@ namespace FileSelectionTextBox
             this.Controls.Add(this.txtFileFolder);
             this.Name = "FolderTextBox";
             this.Size = new System.Drawing.Size(332, 23);
-            this.KeyDown += new System.Windows.Forms.KeyEventHandler(this.FolderTextBox_KeyDown);
+            this.txtFileFolder.KeyDown += new System.Windows.Forms.KeyEventHandler(this.FolderTextBox_KeyDown);
             ((System.ComponentModel.ISupportInitialize)(this.ErrorProvider1)).EndInit();
             this.ResumeLayout(false);
             this.PerformLayout();

@@ -42,7 +42,7 @@ public class FileSelectionTextBoxTests : IDisposable
             Assert.False(box.FileExists);
 
             box.FilePath = file;
-            Ui.Raise(box, "OnKeyDown", new KeyEventArgs(Keys.Return));
+            Ui.Raise(text, "OnKeyDown", new KeyEventArgs(Keys.Return));
             Assert.Equal(Color.Black, text.ForeColor);
             Assert.Equal("", Ui.ErrorOf(box));
             Assert.True(box.FileExists);
@@ -140,7 +140,7 @@ public class FileSelectionTextBoxTests : IDisposable
             Assert.False(box.FolderExists);
 
             box.FolderPath = folder + @"\\";
-            Ui.Raise(box, "OnKeyDown", new KeyEventArgs(Keys.Return));
+            Ui.Raise(text, "OnKeyDown", new KeyEventArgs(Keys.Return));
             Assert.Equal(folder, box.FolderPath);
             Assert.Equal(Color.Black, text.ForeColor);
             Assert.True(box.FolderExists);
