@@ -91,25 +91,23 @@ Public Class ErrorDialogTests
     <Fact>
     Public Sub EmailReportWithAnEmptyFieldOnlyWarns()
         Dim Count As Integer = Messages().Count
-        Dim Warning As String = "You must enter some information on the error and a return email address to continue."
+        Dim CloseWarning As Action =
+            Sub()
+                Assert.Equal("You must enter some information on the error and a return email address to continue.", MessageText())
+                Top().Close()
+            End Sub
         Run(Function() New ErrorHandler.ErrorHandler().NewError(Thrown(), True, "1.2"),
             Sub()
                 Find(Of TextBox)("txtReturnEmailAddress").Text = "user@mail.example"
                 Find(Of Button)("cmdEmailReport").PerformClick()
             End Sub,
-            Sub()
-                Assert.Equal(Warning, MessageText())
-                Top().Close()
-            End Sub,
+            CloseWarning,
             Sub()
                 Find(Of TextBox)("txtUserData").Text = "Clicked Save"
                 Find(Of TextBox)("txtReturnEmailAddress").Text = ""
                 Find(Of Button)("cmdEmailReport").PerformClick()
             End Sub,
-            Sub()
-                Assert.Equal(Warning, MessageText())
-                Top().Close()
-            End Sub,
+            CloseWarning,
             Sub() Top().Close())
         Assert.Equal(Count, Messages().Count)
     End Sub
