@@ -65,6 +65,8 @@ Public Class frmError
 
             Me.EmailSettings.Subject = "Error Report Generated for " & MyException.Source
             Me.EmailSettings.Body = GetHTMLErrorMessageString(MyException, txtUserData.Text, txtReturnEmailAddress.Text, SoftwareVersion)
+            ' Clearing first stops repeat sends from attaching the capture and the files more than once.
+            Me.EmailSettings.AttachmentPaths.Clear()
             Me.EmailSettings.AttachmentPaths.Add(ScreenCaptureImagePath)
             For Each s As String In ListBox1.Items
                 Me.EmailSettings.AttachmentPaths.Add(s)

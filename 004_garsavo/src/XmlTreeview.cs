@@ -398,7 +398,10 @@ namespace garsavo
 				att.Value = tXml.Attributes[i].Value;
 				doc.DocumentElement.Attributes.Append(att);
 			}
-			AddXmlNode(this.Nodes[0],doc.DocumentElement);
+			if(this.Nodes[0].Nodes.Count>0)
+			{
+				AddXmlNode(this.Nodes[0],doc.DocumentElement);
+			}
 			
 				
 			return doc;

@@ -89,6 +89,24 @@ Public Class ErrorDialogTests
     End Sub
 
     <Fact>
+    Public Sub EmailReportSentTwiceAttachesTheCaptureAndEachFileOnce()
+        Dim Count As Integer = Messages().Count
+        Dim Send As Action = Sub() Find(Of Button)("cmdEmailReport").PerformClick()
+        Dim CloseMessage As Action = Sub() Top().Close()
+        Run(Function() New ErrorHandler.ErrorHandler().NewError(Thrown(), True, "1.2"),
+            Sub()
+                Find(Of TextBox)("txtUserData").Text = "Clicked Save"
+                Find(Of TextBox)("txtReturnEmailAddress").Text = "user@mail.example"
+                Find(Of TabControl)("TabControl1").SelectedIndex = 3
+                Find(Of FileSelectionTextBox.FileTextbox)("FileTextBox1").FilePath = Path.GetTempFileName()
+                Find(Of Button)("Button2").PerformClick()
+                Send()
+            End Sub,
+            CloseMessage, Send, CloseMessage, CloseMessage)
+        Assert.Equal({2, 2}, Since(Count).Select(Function(m) AttachmentNames(m).Count))
+    End Sub
+
+    <Fact>
     Public Sub EmailReportWithAnEmptyFieldOnlyWarns()
         Dim Count As Integer = Messages().Count
         Dim CloseWarning As Action =

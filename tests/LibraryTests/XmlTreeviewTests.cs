@@ -141,6 +141,19 @@ public class XmlTreeviewTests
     }
 
     [Fact]
+    public void ARootWithoutChildElementsIsSavedOnce()
+    {
+        XmlTreeview tree = new XmlTreeview();
+        string file = TempFile("<note lang=\"en\">hello</note>");
+        using (Ui.Show(tree))
+        {
+            Assert.True(tree.LoadXml(file));
+            Assert.Equal("<note lang=\"en\">hello</note>", tree.GetXmlDocument().OuterXml);
+        }
+        File.Delete(file);
+    }
+
+    [Fact]
     public void SavingAnEmptyTreeFailsWithError()
     {
         XmlTreeview tree = new XmlTreeview();
