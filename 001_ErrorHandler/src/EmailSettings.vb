@@ -70,22 +70,26 @@ Public Class EmailSettings
     ''' </summary>
     Public Function SendEmail() As Boolean
         Try
-            Dim msg As MailMessage = New MailMessage
-            msg.From = New MailAddress(ReturnEmailAddress)
-            msg.To.Add(ToEmailAddress)
-            msg.Subject = Subject
-            msg.Body = Body
+            ' Disposing the message closes its attachment files, whether or not the send worked.
+            Using msg As MailMessage = New MailMessage
+                msg.From = New MailAddress(ReturnEmailAddress)
+                msg.To.Add(ToEmailAddress)
+                msg.Subject = Subject
+                msg.Body = Body
 
-            ' If this list was set to Nothing, the loop throws and False is returned.
-            For Each Path As String In AttachmentPaths
-                msg.Attachments.Add(New Attachment(Path))
-            Next
+                ' If this list was set to Nothing, the loop throws and False is returned.
+                For Each Path As String In AttachmentPaths
+                    msg.Attachments.Add(New Attachment(Path))
+                Next
 
-            msg.IsBodyHtml = True
-            Dim client As SmtpClient = New SmtpClient
-            If String.IsNullOrEmpty(client.Host) Then client.Host = "smtp.sbcglobal.yahoo.com"
-            client.Credentials = New NetworkCredential("developer@smtp-account.example", "YOUR_SMTP_PASSWORD")
-            client.Send(msg)
+                msg.IsBodyHtml = True
+                Using client As SmtpClient = New SmtpClient
+                    If String.IsNullOrEmpty(client.Host) Then client.Host = "smtp.sbcglobal.yahoo.com"
+                    ' The account and TLS come from the same config element as the server, through
+                    ' its userName, password and enableSsl attributes.
+                    client.Send(msg)
+                End Using
+            End Using
             Return True
         Catch ex As Exception
             Return False

@@ -21,22 +21,25 @@ Public Class ErrorHandler
     ''' </summary>
     Public Function NewError(ByVal ex As Exception, ByVal ShowCloseApplication As Boolean, ByVal SoftwareVersion As String) As Boolean
         Dim myCapture As New ScreenShotDemo.ScreenCapture
-        Dim img As Image = myCapture.CaptureScreen
-        Dim imagefilepath As String = FileTools.GetTempFilePath("jpg", False)
-        myCapture.CaptureScreenToFile(imagefilepath, ImageFormat.Jpeg)
-        Dim myfrmError As New frmError
-        myfrmError.Text = ex.Source
-        myfrmError.PictureBox1.Image = img
-        myfrmError.ScreenCaptureImagePath = imagefilepath
-        myfrmError.MyException = ex
-        myfrmError.SoftwareVersion = SoftwareVersion
-        myfrmError.EmailSettings = EmailSettings
-        myfrmError.cmdCloseApplication.Visible = ShowCloseApplication
-        If myfrmError.ShowDialog() = DialogResult.OK Then
-            Return False
-        Else
-            Return True
-        End If
+        ' The capture and the dialog are disposed once the dialog closes.
+        Using img As Image = myCapture.CaptureScreen
+            Dim imagefilepath As String = FileTools.GetTempFilePath("jpg", False)
+            myCapture.CaptureScreenToFile(imagefilepath, ImageFormat.Jpeg)
+            Using myfrmError As New frmError
+                myfrmError.Text = ex.Source
+                myfrmError.PictureBox1.Image = img
+                myfrmError.ScreenCaptureImagePath = imagefilepath
+                myfrmError.MyException = ex
+                myfrmError.SoftwareVersion = SoftwareVersion
+                myfrmError.EmailSettings = EmailSettings
+                myfrmError.cmdCloseApplication.Visible = ShowCloseApplication
+                If myfrmError.ShowDialog() = DialogResult.OK Then
+                    Return False
+                Else
+                    Return True
+                End If
+            End Using
+        End Using
     End Function
 
     Public Function NewError(ByVal ex As Exception, ByVal ShowCloseApplication As Boolean) As Boolean
@@ -46,19 +49,22 @@ Public Class ErrorHandler
 
     Public Function NewFeatureRequest(ByVal SoftwareVersion As String) As Boolean
         Dim myCapture As New ScreenShotDemo.ScreenCapture
-        Dim img As Image = myCapture.CaptureScreen
-        Dim imagefilepath As String = FileTools.GetTempFilePath("jpg", False)
-        myCapture.CaptureScreenToFile(imagefilepath, ImageFormat.Jpeg)
-        Dim myfrmFeatureRequest As New frmFeatureRequest
-        myfrmFeatureRequest.PictureBox1.Image = img
-        myfrmFeatureRequest.ScreenCaptureImagePath = imagefilepath
-        myfrmFeatureRequest.SoftwareVersion = SoftwareVersion
-        myfrmFeatureRequest.EmailSettings = EmailSettings
-        If myfrmFeatureRequest.ShowDialog() = DialogResult.OK Then
-            Return False
-        Else
-            Return True
-        End If
+        ' The capture and the dialog are disposed once the dialog closes.
+        Using img As Image = myCapture.CaptureScreen
+            Dim imagefilepath As String = FileTools.GetTempFilePath("jpg", False)
+            myCapture.CaptureScreenToFile(imagefilepath, ImageFormat.Jpeg)
+            Using myfrmFeatureRequest As New frmFeatureRequest
+                myfrmFeatureRequest.PictureBox1.Image = img
+                myfrmFeatureRequest.ScreenCaptureImagePath = imagefilepath
+                myfrmFeatureRequest.SoftwareVersion = SoftwareVersion
+                myfrmFeatureRequest.EmailSettings = EmailSettings
+                If myfrmFeatureRequest.ShowDialog() = DialogResult.OK Then
+                    Return False
+                Else
+                    Return True
+                End If
+            End Using
+        End Using
     End Function
 
     Public Function NewBackgroundEmail(ByVal Subject As String, ByVal Body As String, ByVal AttachmentFilepath As String) As Boolean

@@ -42,7 +42,7 @@ Module mdlHTMLError
         nvc.Add("User Information", CleanHTML(UserData))
         nvc.Add("Return Email Address", CleanHTML(ReturnEmailAddress))
 
-        MainTopDescriptionHTML &= MainHeaderHTML.Replace("<!--HEADER-->", "Error Information")
+        MainTopDescriptionHTML &= MainHeaderHTML.Replace("<!--HEADER-->", "Feature Request Information")
         MainTopDescriptionHTML &= CollectionToHtmlTable(nvc)
 
         Return MainTopDescriptionHTML
