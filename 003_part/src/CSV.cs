@@ -166,8 +166,9 @@ public static class CSV
     /// <returns>массив разделённый по запятым</returns>
     public static string[] CsvSplit(string line)
     {
-        // Every comma starts a new field. An empty line yields one empty field and therefore a row
-        // with one empty cell.
+        // Every comma outside double quotes starts a new field, and a quoted field loses its quotes:
+        // 1,"Smith, John" gives "1" and "Smith, John". An empty line yields one empty field and
+        // therefore a row with one empty cell.
         string[] Array = line.Split(',');
         //Массив разделённый запятыми
         List<string> FResult = new List<string>();
@@ -178,15 +179,30 @@ public static class CSV
         // проходим по массиву элементов
         for (int i = 0; i <= Array.Length - 1; i++)
         {
+            if ((bQuoted == false) && Array[i].StartsWith("\""))
+            {
+                bQuoted = true;
+                StrTemp = "";
+                Array[i] = Array[i].Substring(1);
+            }
             if ((bQuoted == true))
             {
-                StrTemp += Array[i] + ","; //Формируем целиковую строку внутри кавычек , включая ранее разбитые запятыми элементы
+                if (Array[i].EndsWith("\""))
+                {
+                    FResult.Add(StrTemp + Array[i].Substring(0, Array[i].Length - 1));
+                    bQuoted = false;
+                }
+                else
+                    StrTemp += Array[i] + ","; //Формируем целиковую строку внутри кавычек , включая ранее разбитые запятыми элементы
             }
             else
             {
                 FResult.Add(Array[i]);
             }
         }
+        // A quote that is never closed keeps the rest of the line as one field.
+        if (bQuoted == true)
+            FResult.Add(StrTemp.Substring(0, StrTemp.Length - 1));
         return FResult.ToArray();
     }
 
@@ -239,8 +255,8 @@ public static class CSV
             Tmp = dr.ItemArray[i].ToString();
             FResult += Tmp + ",";
         }
-        // TrimEnd removes every trailing comma, so the values "1", "", "" produce just "1".
-        FResult = FResult.TrimEnd(',');
+        // Only the comma after the last value is cut, so the values "1", "", "" produce "1,,".
+        FResult = FResult.Substring(0, Math.Max(0, FResult.Length - 1));
         return FResult;
     }
 }

@@ -25,9 +25,8 @@ public static class FileTools
         //IF ISNULL szPath THEN RETURN
         if (!(string.IsNullOrEmpty(szPath)))
         {
-            // This check needs at least two characters, so a one-character path throws
-            // ArgumentOutOfRangeException.
-            if (szPath.Substring(1, 1) == ":")
+            // A one-character path has neither a drive nor a server and is taken as a name.
+            if ((szPath.Length > 1) && (szPath.Substring(1, 1) == ":"))
             {
                 //IF PATH STARTS WITH [DRIVE]:
                 szDrive2 = szPath.Substring(0, 2);
@@ -36,7 +35,7 @@ public static class FileTools
                 //REMOVE FROM FILENAME
 
             }
-            else if (szPath.Substring(0, 2) == @"\\")
+            else if (szPath.StartsWith(@"\\"))
             {
                 //IF PATH STARTS WITH [SERVER,]\\[SERVER]
                 szPath = szPath.Substring(2);
@@ -147,8 +146,8 @@ public static class FileTools
     {
         char[] trimms = { '\\' };
         string szPath = null;
-        // Drive and directory are used only when both are non-empty. Otherwise both are dropped
-        // and the path is built from the name and extension alone. The non-short-circuit &
+        // Drive and directory are joined here when both are non-empty; a directory without a drive
+        // is kept below, and a drive without a directory is dropped. The non-short-circuit &
         // dereferences both strings, so a null in either throws.
         if ((szDrive.Length > 0) & (szDir.Length > 0))
         {
@@ -184,6 +183,13 @@ public static class FileTools
                 //APPEARS TO BE FOLDER, NO EXTENSION
                 szPath = szDrive + @"\" + szDir;
             }
+        }
+        else if (szDir.Length > 0)
+        {
+            //NO DRIVE: THE DIRECTORY, RELATIVE OR ROOTED, IS KEPT AS PATHSPLIT GIVES IT, WITH ITS SLASH
+            if ((szExt.Length > 0) && !(szExt.StartsWith(".")))
+                szExt = "." + szExt;
+            szPath = szDir + szFName.Trim(trimms) + szExt;
         }
         else if (szFName.Length > 0)
         {
@@ -251,7 +257,8 @@ public static class FileTools
     public static string PathMake(string szDrive)
     {
 
-        return PathMake(szDrive, "", "", "");
+        // The root directory makes the drive's own path: "C:" gives "C:\".
+        return PathMake(szDrive, @"\", "", "");
 
     }
 

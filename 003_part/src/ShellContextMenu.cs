@@ -19,6 +19,7 @@ public static class ShellContextMenu
             // An extension is swapped for the progID in its default value. If the extension key
             // does not exist, OpenSubKey returns null and this line throws.
             fileType = (string)extKey.GetValue("");
+            extKey.Close();
 
         }
 
@@ -57,6 +58,7 @@ public static class ShellContextMenu
         {
             RegistryKey extKey = Registry.ClassesRoot.OpenSubKey(fileType);
             fileType = (string)extKey.GetValue("");
+            extKey.Close();
         }
         string keyPath = string.Format(@"{0}\shell\{1}", fileType, shellKeyName);
         try

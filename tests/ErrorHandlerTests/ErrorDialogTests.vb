@@ -12,7 +12,7 @@ Public Class ErrorDialogTests
     End Function
 
     Private Function Reports() As String()
-        Return Directory.GetFiles(Environment.CurrentDirectory, "tmp*.htm")
+        Return Directory.GetFiles(Path.GetTempPath(), "tmp*.htm")
     End Function
 
     <Fact>
@@ -84,7 +84,7 @@ Public Class ErrorDialogTests
         Dim Names As List(Of String) = AttachmentNames(Sent)
         Assert.Equal(2, Names.Count)
         Assert.Matches("^tmp.*\.jpg$", Names(0))
-        Assert.Equal({&HFF, &HD8}, File.ReadAllBytes(Names(0)).Take(2).Select(Function(b) CInt(b)))
+        Assert.Equal({&HFF, &HD8}, File.ReadAllBytes(Path.Combine(Path.GetTempPath(), Names(0))).Take(2).Select(Function(b) CInt(b)))
         Assert.Equal(Path.GetFileName(Attachment), Names(1))
     End Sub
 

@@ -30,7 +30,7 @@ public class PartTests
         DataTable table = CSV.PopulateDataTableFromUploadedFile(file, true);
         Assert.Equal("Name, Age,Column-3", CSV.DatatableHeadertoString(table));
         Assert.Equal(2, table.Rows.Count);
-        Assert.Equal("a,1", CSV.DataRowtoString(table.Rows[0]));
+        Assert.Equal("a,1,", CSV.DataRowtoString(table.Rows[0]));
         Assert.Equal(DBNull.Value, table.Rows[0][2]);
         Assert.Equal("b,2,extra", CSV.DataRowtoString(table.Rows[1]));
         File.Delete(file);
@@ -43,6 +43,7 @@ public class PartTests
         Assert.Equal("Column-1,Column-2,Column-3", CSV.DatatableHeadertoString(table));
         Assert.Equal(new[] { "x", "1" }, Column(table));
         Assert.Equal(new[] { "x", "", "y" }, CSV.CsvSplit("x,,y"));
+        Assert.Equal(new[] { "1", "Smith, John", "3" }, CSV.CsvSplit("1,\"Smith, John\",3"));
     }
 
     [Fact]
@@ -83,7 +84,8 @@ public class PartTests
         Assert.Equal(@"C:\dir", FileTools.PathMake("C:", @"\dir\"));
         Assert.Equal("f.txt", FileTools.PathMake("", "", "f", ".txt"));
         Assert.Equal("f.txt", FileTools.PathMake("C:", "", "f", "txt"));
-        Assert.Null(FileTools.PathMake("C:"));
+        Assert.Equal(@"dir\f.txt", FileTools.PathMake("", @"dir\", "f", "txt"));
+        Assert.Equal(@"C:\", FileTools.PathMake("C:"));
     }
 
     [Fact]
