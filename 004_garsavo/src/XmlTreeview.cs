@@ -84,6 +84,8 @@ namespace garsavo
         public bool LoadXml(XmlDocument doc)
 		{
 			this.Error = null;
+			// As when loading from a file, the new document replaces the old tree.
+			this.Nodes.Clear();
 			this.sourceXml = doc;
 			AddTreeNode(sourceXml.DocumentElement,null);
 			if(Error!=null)
@@ -195,7 +197,8 @@ namespace garsavo
 					}
 					else
 					{
-						tNode.SelectedImageIndex = (int)TreeNodeSelectedImages[xNode.Name];
+						// A name with no selected-image entry falls back to DefaultSelectedImageIndex.
+						tNode.SelectedImageIndex = (int)(TreeNodeSelectedImages[xNode.Name] ?? DefaultSelectedImageIndex);
 					}
 				}
 				else
@@ -343,11 +346,13 @@ namespace garsavo
 					fs = new FileStream(path,FileMode.CreateNew);
 					fs.Close();
 				}
-				StreamWriter sw = new StreamWriter(path);
-				// GetXmlDocument returns null for an empty tree. Save then throws, and the catch
-				// below reports it through Error.
-				this.GetXmlDocument().Save(sw);
-				sw.Close();
+				// GetXmlDocument returns null for an empty tree. Save then throws, the writer is
+				// closed all the same, and the catch below reports it through Error.
+				using(StreamWriter sw = new StreamWriter(path))
+				{
+					this.GetXmlDocument().Save(sw);
+					sw.Close();
+				}
 			}
 			catch(Exception ex)
 			{

@@ -48,6 +48,9 @@ public class XmlTreeviewTests
             Assert.Equal(1, completed);
             TreeNode root = tree.Nodes[0];
             Assert.Equal(new[] { 3, 4, 1, 2 }, new[] { root.ImageIndex, root.SelectedImageIndex, root.Nodes[0].ImageIndex, root.Nodes[0].SelectedImageIndex });
+            tree.TreeNodeImages["config"] = 5;
+            Assert.True(tree.LoadXml(file));
+            Assert.Equal(new[] { 5, 4 }, new[] { tree.Nodes[0].ImageIndex, tree.Nodes[0].SelectedImageIndex });
         }
         File.Delete(file);
     }
@@ -60,7 +63,6 @@ public class XmlTreeviewTests
         {
             Assert.True(tree.LoadXml(Document(Config)));
             Assert.Equal(new[] { "12", "1", "2" }, Labels(tree.Nodes));
-            tree.Nodes.Clear();
             tree.TreeNodeTextSource = TreeNodeTextSources.XmlNodeAttribute;
             tree.XmlAttributeName = "name";
             Assert.True(tree.LoadXml(Document("<config name=\"c\">" + Config.Substring(8))));
