@@ -212,7 +212,7 @@ namespace FileSelectionTextBox
 
         public System.IO.FileInfo FileInfo
         {
-            get { return new System.IO.FileInfo(txtFileFolder.Text); }
+            get { return new System.IO.FileInfo(AbsolutePath); }
         }
 
         [System.ComponentModel.Browsable(true), System.ComponentModel.DefaultValue(""), System.ComponentModel.Bindable(false), System.ComponentModel.Category("Misc"), System.ComponentModel.Description("The filter to be applied to the FileOpenDialog."), System.ComponentModel.DesignOnly(false), System.ComponentModel.DisplayName("Filter"), System.ComponentModel.ReadOnly(false)]
@@ -243,12 +243,13 @@ namespace FileSelectionTextBox
         [System.ComponentModel.Browsable(false)]
         public bool FileExists
         {
-            get { return System.IO.File.Exists(txtFileFolder.Text); }
+            get { return System.IO.File.Exists(AbsolutePath); }
         }
 
         /// <summary>
         /// The path as typed, or resolved against BasePath when ShowRelativePath is on, as CheckPath
-        /// resolves it.
+        /// resolves it. A path that cannot be resolved, with no BasePath or with characters that a
+        /// path cannot hold, is taken as typed.
         /// </summary>
         [System.ComponentModel.Browsable(false)]
         public string AbsolutePath
@@ -256,7 +257,14 @@ namespace FileSelectionTextBox
             get
             {
                 if (bShowRelativePath == false) return txtFileFolder.Text;
-                return System.IO.Path.GetFullPath(System.IO.Path.Combine(sBasePath, txtFileFolder.Text));
+                try
+                {
+                    return System.IO.Path.GetFullPath(System.IO.Path.Combine(sBasePath, txtFileFolder.Text));
+                }
+                catch (System.Exception)
+                {
+                    return txtFileFolder.Text;
+                }
             }
         }
 
@@ -289,7 +297,7 @@ namespace FileSelectionTextBox
             }
             else
             {
-                if (!System.IO.File.Exists(System.IO.Path.GetFullPath(System.IO.Path.Combine(sBasePath, txtFileFolder.Text))))
+                if (!System.IO.File.Exists(AbsolutePath))
                 {
                     ErrorProvider1.SetError(this, "File does not exist.");
                     txtFileFolder.ForeColor = System.Drawing.Color.Red;

@@ -275,9 +275,16 @@ namespace FileSelectionTextBox
 
                 // Path.Combine returns the text unchanged when it is already rooted, and
                 // GetFullPath folds any "..": base "C:\Data" with "..\Logs" resolves to "C:\Logs".
-                // A null BasePath makes Combine throw.
-                rootPath = System.IO.Path.Combine(sBasePath, txtFileFolder.Text);
-                fullpath = System.IO.Path.GetFullPath(rootPath);
+                // With no BasePath, or characters that a path cannot hold, the path is taken as typed.
+                try
+                {
+                    rootPath = System.IO.Path.Combine(sBasePath, txtFileFolder.Text);
+                    fullpath = System.IO.Path.GetFullPath(rootPath);
+                }
+                catch (System.Exception)
+                {
+                    fullpath = txtFileFolder.Text;
+                }
                 if (!System.IO.Directory.Exists(fullpath))
                 {
                     ErrorProvider1.SetError(this, "Folder does not exist.");

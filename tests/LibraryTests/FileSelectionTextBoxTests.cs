@@ -64,6 +64,8 @@ public class FileSelectionTextBoxTests : IDisposable
             Assert.False(Path.IsPathRooted(fileBox.FilePath));
             Assert.Equal(file, fileBox.AbsolutePath);
             Assert.True(fileBox.CheckPath());
+            Assert.True(fileBox.FileExists);
+            Assert.Equal(file, fileBox.FileInfo.FullName);
 
             Ui.Raise(Ui.Find<TextBox>(folderBox, "txtFileFolder"), "OnDragDrop", Ui.Drop(folder));
             Assert.False(Path.IsPathRooted(folderBox.FolderPath));
@@ -72,6 +74,13 @@ public class FileSelectionTextBoxTests : IDisposable
 
             fileBox.FilePath = "missing.txt";
             Assert.False(fileBox.CheckPath());
+
+            fileBox.BasePath = null;
+            folderBox.BasePath = null;
+            Ui.Raise(Ui.Find<TextBox>(fileBox, "txtFileFolder"), "OnLeave", EventArgs.Empty);
+            Assert.Equal("File does not exist.", Ui.ErrorOf(fileBox));
+            Ui.Raise(Ui.Find<TextBox>(folderBox, "txtFileFolder"), "OnLeave", EventArgs.Empty);
+            Assert.Equal("Folder does not exist.", Ui.ErrorOf(folderBox));
         }
     }
 
