@@ -108,7 +108,6 @@ namespace FileSelectionTextBox
         private InputOutput.PathFunctions MyPath = new InputOutput.PathFunctions();
 
         private string sBasePath;
-        private bool bRelativePath;
 
         private string sFilter;
         private string sDragDropFileFilter;

@@ -91,7 +91,7 @@ namespace FileSelectionTextBox
             this.Controls.Add(this.txtFileFolder);
             this.Name = "FolderTextBox";
             this.Size = new System.Drawing.Size(332, 23);
-            this.txtFileFolder.KeyDown += new System.Windows.Forms.KeyEventHandler(this.FolderTextBox_KeyDown);
+            this.txtFileFolder.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtFileFolder_KeyDown);
             ((System.ComponentModel.ISupportInitialize)(this.ErrorProvider1)).EndInit();
             this.ResumeLayout(false);
             this.PerformLayout();
@@ -142,34 +142,33 @@ namespace FileSelectionTextBox
             // anything that is neither file nor folder empties the text, which the check then
             // flags.
             string[] files = (string[])e.Data.GetData(System.Windows.Forms.DataFormats.FileDrop, true);
-            string outvar = null;
+            string folderPath = null;
             if (System.IO.File.Exists(files[0]))
             {
-                FileTools.FileToolsSplitPath angResult;
+                FileTools.FileToolsSplitPath splitPath;
 
-                angResult = new FileTools.FileToolsSplitPath();
-                angResult = FileTools.PathSplit(files[0]);
-                outvar = FileTools.PathMake(angResult.Drive, angResult.Path, "", "");
+                splitPath = FileTools.PathSplit(files[0]);
+                folderPath = FileTools.PathMake(splitPath.Drive, splitPath.Path, "", "");
                 // Trailing backslashes are removed so dropped, browsed and typed paths share one
                 // form.
-                outvar = outvar.TrimEnd('\\');
+                folderPath = folderPath.TrimEnd('\\');
             }
             else if (System.IO.Directory.Exists(files[0]))
             {
-                outvar = files[0];
-                outvar = outvar.TrimEnd('\\');
+                folderPath = files[0];
+                folderPath = folderPath.TrimEnd('\\');
             }
             else
             {
-                outvar = "";
+                folderPath = "";
             }
             if (bShowRelativePath == false)
             {
-                txtFileFolder.Text = outvar;
+                txtFileFolder.Text = folderPath;
             }
             else
             {
-                txtFileFolder.Text = MyPath.RelativePath(sBasePath, outvar);
+                txtFileFolder.Text = MyPath.RelativePath(sBasePath, folderPath);
             }
             CheckPath();
         }
@@ -190,7 +189,7 @@ namespace FileSelectionTextBox
             }
         }
 
-        private void FolderTextBox_KeyDown(object sender, System.Windows.Forms.KeyEventArgs e)
+        private void txtFileFolder_KeyDown(object sender, System.Windows.Forms.KeyEventArgs e)
         {
             // Enter trims the same way before validating, as a drop does.
             if (e.KeyData == System.Windows.Forms.Keys.Return)
