@@ -247,13 +247,11 @@ public static class CSV
 
     public static string DataRowtoString(DataRow dr)
     {
-        string Tmp = "";
         string FResult = "";
         int i = 0;
         for (i = 0; i <= dr.Table.Columns.Count - 1; i++)
         {
-            Tmp = dr.ItemArray[i].ToString();
-            FResult += Tmp + ",";
+            FResult += dr.ItemArray[i].ToString() + ",";
         }
         // Only the comma after the last value is cut, so the values "1", "", "" produce "1,,".
         FResult = FResult.Substring(0, Math.Max(0, FResult.Length - 1));

@@ -13,9 +13,8 @@ public static class DatatableFuncs
     /// <summary>
     /// Отсортировать таблицу по порядку значений в определённом поле
     /// </summary>
-    public static DataTable AlphabeticSort(DataTable dtTable, string Tablename, SortMethod sortOrder)
+    public static DataTable AlphabeticSort(DataTable dtTable, string ColumnName, SortMethod sortOrder)
     {
-        DataSet myset = new DataSet();
         string order = "";
         string SortString = "{0} {1}";
         // Any value outside the two enum members leaves order empty, and an empty order sorts
@@ -30,9 +29,9 @@ public static class DatatableFuncs
                 break;
         }
 
-        // Tablename is used as a column name here, so ("Name", Descending) gives the sort "Name
-        // DESC". The rows come back in a new table, in the sorted order.
-        dtTable.DefaultView.Sort = string.Format(SortString, Tablename, order);
+        // ("Name", Descending) gives the sort "Name DESC". The rows come back in a new table, in the
+        // sorted order.
+        dtTable.DefaultView.Sort = string.Format(SortString, ColumnName, order);
         dtTable = dtTable.DefaultView.ToTable();
         return dtTable;
     }

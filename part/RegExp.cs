@@ -109,8 +109,7 @@ public static class RegExp
         {
             // Group 0 is the whole match. A group number the pattern doesn't define yields an
             // empty string instead of throwing.
-            string Res = m.Groups[Group].Value;
-            FResult = Res;
+            FResult = m.Groups[Group].Value;
         }
         return FResult;
     }
