@@ -269,9 +269,7 @@ namespace FileSelectionTextBox
 
         public bool CheckPath()
         {
-            bool CheckPath = false;
-
-            CheckPath = true;
+            bool CheckPath = true;
             ErrorProvider1.Clear();
             if (bShowRelativePath == false)
             {

@@ -241,9 +241,7 @@ namespace FileSelectionTextBox
         /// </summary>
         public bool CheckPath()
         {
-            bool CheckPath = false;
-
-            CheckPath = true;
+            bool CheckPath = true;
             ErrorProvider1.Clear();
 
             if (bShowRelativePath == false)

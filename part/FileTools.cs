@@ -364,9 +364,8 @@ public static class FileTools
     /// <returns>В случае одинакового содержимого True</returns>
     public static bool File_Compare(string sFirstFile, string sSecondFile)
     {
-        bool FResult = false;
+        bool FResult = true;
         int iFile = 0;
-        FResult = true;
         //validate input parameters
         if ((string.IsNullOrEmpty(sFirstFile)) || (string.IsNullOrEmpty(sSecondFile)))
             return false;

@@ -21,7 +21,6 @@ public static class RegExp
         var myRegex = new Regex(Pattern);
         var m = myRegex.Match(Test);
         // проверить успешно ли найдено совпадения
-        FResult = false;
         if ((m.Success))
         {
             // The match position goes to the console as a side effect, and only when a match is
@@ -104,7 +103,6 @@ public static class RegExp
         string FResult = string.Empty;
         var myRegex = new Regex(Pattern);
         Match m = myRegex.Match(Test);
-        FResult = "";
         if ((m.Success))
         {
             // Group 0 is the whole match. A group number the pattern doesn't define yields an
