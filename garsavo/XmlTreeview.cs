@@ -307,7 +307,7 @@ namespace garsavo
 		public string GetTreeNodeAttribute(TreeNode tNode,string attName)
 		{
 			XmlElement xEl = (XmlElement)tNode.Tag;
-			return xEl.Attributes[attName].Value.ToString();
+			return xEl.Attributes[attName].Value;
 		}
 		
 		/// <summary>
@@ -327,7 +327,7 @@ namespace garsavo
 		public string GetTreeNodeInnerText(TreeNode tNode)
 		{
 			XmlElement xEl = (XmlElement)tNode.Tag;
-			return xEl.InnerText.ToString();
+			return xEl.InnerText;
 		}
 
 		/// <summary>
